@@ -1,0 +1,124 @@
+' What a person does at SoundTool2's screen: starts it with a list, uses its menus, drops files on
+' the grid, answers its dialogs and reads its messages.
+Friend Module Person
+
+    Friend Messages As New List(Of String)
+
+    ' Starts SoundTool2 as "Soundtool2.exe LIST" does: under the test host the command line's
+    ' first argument names the list, so the rows are written there.
+    Friend Function Start(ByVal ParamArray myRows()() As Object) As frmSoundTool2
+        Dim myList As New dsSound
+        Dim myForm As New frmSoundTool2
+
+        For Each myRow As Object() In myRows
+            myList.Sound.Rows.Add(myRow)
+        Next
+        myList.WriteXml(Environment.GetCommandLineArgs()(1))
+        Messages.Clear()
+        Answering(AddressOf myForm.Show)
+        Return myForm
+    End Function
+
+    Friend Function Sounds(ByVal myForm As Form) As DataTable
+        Return myForm.Controls.OfType(Of DataGrid)().Single().DataSource
+    End Function
+
+    ' The timer's players come first, then the preview players.
+    Friend Function Players(ByVal myForm As Form) As List(Of AxMediaPlayer.AxMediaPlayer)
+        Return myForm.Controls.OfType(Of AxMediaPlayer.AxMediaPlayer)().ToList()
+    End Function
+
+    Friend Sub Choose(ByVal myForm As Form, ByVal ParamArray sItems() As String)
+        Dim myMenu As Menu = myForm.Menu
+
+        For Each sItem As String In sItems
+            myMenu = myMenu.MenuItems.Cast(Of MenuItem)().First(Function(m) m.Text = sItem)
+        Next
+        CType(myMenu, MenuItem).PerformClick()
+    End Sub
+
+    ' Calls a member that is not public: an event of a control (OnDragDrop) or the form's own.
+    Friend Function Hidden(ByVal myObject As Object, ByVal sName As String, ByVal ParamArray args() As Object) As Object
+        Const flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim myMethod As MethodInfo = myObject.GetType().GetMethod(sName, flags)
+
+        If myMethod Is Nothing Then Return myObject.GetType().GetProperty(sName, flags).GetValue(myObject)
+        Return myMethod.Invoke(myObject, args)
+    End Function
+
+    ' Mono writes its registry to disk some seconds after a change; another program reads it at once.
+    Friend Sub Flush(ByVal sSection As String)
+        Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\VB and VBA Program Settings\SoundTool2\" & sSection)?.Flush()
+    End Sub
+
+    Friend Sub Tick(ByVal myForm As Form, ByVal iTimes As Integer)
+        For i As Integer = 1 To iTimes
+            Hidden(myForm, "TimerEventProcessor", Nothing, EventArgs.Empty)
+        Next
+    End Sub
+
+    Friend Function Wav(ByVal sPath As String, ByVal dSeconds As Double) As String
+        Using myWriter As New NAudio.Wave.WaveFileWriter(sPath, New NAudio.Wave.WaveFormat(8000, 8, 1))
+            myWriter.Write(New Byte(CInt(8000 * dSeconds) - 1) {}, 0, CInt(8000 * dSeconds))
+        End Using
+        Return sPath
+    End Function
+
+    ' Does act, answering each modal window it opens: a message box is read into Messages and
+    ' answered with sButton (or its first button), a file dialog gets sFile typed in and is
+    ' confirmed (cancelled when sFile is Nothing), any other window is handed to other.
+    Friend Sub Answering(ByVal act As Action, Optional ByVal sButton As String = "OK", Optional ByVal sFile As String = Nothing, Optional ByVal other As Action(Of Form) = Nothing)
+        Dim myTimer As New Timer With {.Interval = 20}
+
+        AddHandler myTimer.Tick, Sub()
+                                     For Each myWindow As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible AndAlso f.Tag Is Nothing).ToList()
+                                         myWindow.Tag = "answered"
+                                         myWindow.BeginInvoke(New MethodInvoker(Sub() Answer(myWindow, sButton, sFile, other)))
+                                     Next
+                                 End Sub
+        myTimer.Start()
+        Try
+            act()
+        Finally
+            myTimer.Dispose()
+        End Try
+    End Sub
+
+    Private Sub Answer(ByVal myWindow As Form, ByVal sButton As String, ByVal sFile As String, ByVal other As Action(Of Form))
+        Dim myText As FieldInfo = myWindow.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim myButtons As IEnumerable(Of Button) = myWindow.Controls.OfType(Of Button)()
+
+        If myText IsNot Nothing Then
+            Messages.Add(myText.GetValue(myWindow))
+        ElseIf TypeOf myWindow Is FrmConfigure Then
+            other(myWindow)
+            Return
+        ElseIf sFile Is Nothing Then
+            sButton = "Cancel"
+        Else
+            ' A path in another folder first takes the dialog there: it is answered again while open.
+            myWindow.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+            myButtons.First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+            myWindow.Tag = Nothing
+            Return
+        End If
+        Call If(myButtons.FirstOrDefault(Function(b) b.Text = sButton), myButtons.First()).PerformClick()
+    End Sub
+
+End Module
+
+' Started with no argument, as a person starts SoundTool2, for the test of job 2: prints the paths
+' of the rows it loaded.
+Friend Module Program
+
+    Friend Sub Main()
+        Dim myForm As New frmSoundTool2
+
+        myForm.Show()
+        For Each myRow As DataRow In Sounds(myForm).Rows
+            Console.WriteLine(myRow("Path"))
+        Next
+        Environment.Exit(0)
+    End Sub
+
+End Module
