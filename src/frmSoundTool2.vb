@@ -303,7 +303,8 @@ Public Class frmSoundTool2
         Dim RealPos As Integer
         Dim myRandom As Double
 
-        CheckRegistration(1)
+        ' After the reminder's hard stop nothing more is started this tick.
+        If Not CheckRegistration(1) Then Exit Sub
 
         ' Starting at a random row and wrapping with Mod gives every row one chance per tick, with
         ' no fixed favourite order. Example: with 4 rows and Rnd() = 0.6, i becomes 2 and rows are
@@ -321,7 +322,7 @@ Public Class frmSoundTool2
             ' if random number is less or equal to sound, play
             If ((myRandom * Me.dNormalizeFrequency) < Me.gdsSound.Sound(i).Frequency) And Not gdsSound.Sound(i).HasErrors Then
                 'find free player
-                For iNewThread = 0 To 10
+                For iNewThread = 0 To Me.myMMC.Length - 1
                     ' A slot is free only if it is not flagged and its player is stopped or
                     ' closed. Background slots keep bInUse set, so random sounds never take them
                     ' over.

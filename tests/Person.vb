@@ -19,8 +19,12 @@ Friend Module Person
         Return myForm
     End Function
 
+    Friend Function Grid(ByVal myForm As Form) As DataGrid
+        Return myForm.Controls.OfType(Of DataGrid)().Single()
+    End Function
+
     Friend Function Sounds(ByVal myForm As Form) As DataTable
-        Return myForm.Controls.OfType(Of DataGrid)().Single().DataSource
+        Return Grid(myForm).DataSource
     End Function
 
     ' The timer's players come first, then the preview players.
@@ -63,6 +67,38 @@ Friend Module Person
         End Using
         Return sPath
     End Function
+
+    ' Sun .au: big-endian header, then 8000 8-bit samples a second, one channel.
+    Friend Function Au(ByVal sPath As String, ByVal dSeconds As Double) As String
+        Dim iSamples As Integer = CInt(8000 * dSeconds)
+
+        Using myWriter As New BinaryWriter(File.Create(sPath))
+            For Each iWord As Integer In {&H2E736E64, 24, iSamples, 2, 8000, 1}
+                myWriter.Write(BitConverter.GetBytes(iWord).Reverse().ToArray())
+            Next
+            myWriter.Write(New Byte(iSamples - 1) {})
+        End Using
+        Return sPath
+    End Function
+
+    ' Two quarter notes at one second each: the tempo event doubles the default half second.
+    Friend Function Midi(ByVal sPath As String) As String
+        Dim myEvents As New NAudio.Midi.MidiEventCollection(0, 480)
+
+        myEvents.AddEvent(New NAudio.Midi.TempoEvent(1000000, 0), 0)
+        myEvents.AddEvent(New NAudio.Midi.MetaEvent(NAudio.Midi.MetaEventType.EndTrack, 0, 960), 0)
+        NAudio.Midi.MidiFile.Export(sPath, myEvents)
+        Return sPath
+    End Function
+
+    Friend Sub Pump(ByVal dSeconds As Double, ByVal bDone As Func(Of Boolean))
+        Dim myEnd As Date = Now.AddSeconds(dSeconds)
+
+        Do Until bDone() OrElse Now > myEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
 
     ' Does act, answering each modal window it opens: a message box is read into Messages and
     ' answered with sButton (or its first button), a file dialog gets sFile typed in and is
