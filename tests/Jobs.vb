@@ -73,30 +73,40 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job03_to_07_NewOpenSaveAsSaveClear()
+    Public Sub Job03_NewThenSaveAsksForAName()
+        myForm = Start({"a", 0, 1, 50, 2, Wav(InFolder("one.wav"), 1)})
+        Choose(myForm, "File", "New")
+        Assert.Equal(0, Sounds(myForm).Rows.Count)
+        Answering(Sub() Choose(myForm, "File", "Save"), sFile:=InFolder("new.st2"))
+        Assert.Equal(InFolder("new.st2"), GetSetting("SoundTool2", "Startup", "Database"))
+        Assert.Contains("<dsSound", File.ReadAllText(InFolder("new.st2")))
+    End Sub
+
+    <Fact>
+    Public Sub Job04_05_SaveAsThenOpenGivesTheSameRows()
         Dim sSound As String = Wav(InFolder("one.wav"), 1)
 
         myForm = Start({"a", 0, 1, 50, 2, sSound})
         Answering(Sub() Choose(myForm, "File", "Save As ..."), sFile:=InFolder("saved.st2"))
         Assert.Equal(InFolder("saved.st2"), GetSetting("SoundTool2", "Startup", "Database"))
-        Choose(myForm, "File", "New")
-        Assert.Equal(0, Sounds(myForm).Rows.Count)
-
+        myForm.Dispose()
+        myForm = Start()
         Answering(Sub() Choose(myForm, "File", "Open"), sFile:=InFolder("saved.st2"))
         Assert.Equal({"a", 0.0, 1.0, 50, 2, sSound}, Sounds(myForm).Rows(0).ItemArray)
         Assert.Equal(InFolder("saved.st2"), GetSetting("SoundTool2", "Startup", "Database"))
+    End Sub
+
+    <Fact>
+    Public Sub Job06_07_SaveWritesTheCurrentFileAndClearEmpties()
+        Dim myList As New dsSound
+
+        myForm = Start({"a", 0, 1, 50, 2, Wav(InFolder("one.wav"), 1)})
         Sounds(myForm).Rows(0)("Name") = "b"
         Choose(myForm, "File", "Save")
         Choose(myForm, "File", "Clear")
         Assert.Equal(0, Sounds(myForm).Rows.Count)
-        Answering(Sub() Choose(myForm, "File", "Open"), sFile:=InFolder("saved.st2"))
-        Assert.Equal("b", Sounds(myForm).Rows(0)("Name"))
-
-        ' After New, Save asks for a name like Save As.
-        Choose(myForm, "File", "New")
-        Answering(Sub() Choose(myForm, "File", "Save"), sFile:=InFolder("new.st2"))
-        Assert.Equal(InFolder("new.st2"), GetSetting("SoundTool2", "Startup", "Database"))
-        Assert.Contains("<dsSound", File.ReadAllText(InFolder("new.st2")))
+        myList.ReadXml(Environment.GetCommandLineArgs()(1))
+        Assert.Equal("b", myList.Sound.Rows(0)("Name"))
     End Sub
 
     <Fact>

@@ -41,7 +41,7 @@ Friend Module Person
         CType(myMenu, MenuItem).PerformClick()
     End Sub
 
-    ' Calls a member that is not public: an event of a control (OnDragDrop) or the form's own.
+    ' Calls a method that is not public, such as a control's OnDragDrop, or reads such a property.
     Friend Function Hidden(ByVal myObject As Object, ByVal sName As String, ByVal ParamArray args() As Object) As Object
         Const flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
         Dim myMethod As MethodInfo = myObject.GetType().GetMethod(sName, flags)
@@ -55,6 +55,7 @@ Friend Module Person
         Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\VB and VBA Program Settings\SoundTool2\" & sSection)?.Flush()
     End Sub
 
+    ' What tmrMain does at each tick.
     Friend Sub Tick(ByVal myForm As Form, ByVal iTimes As Integer)
         For i As Integer = 1 To iTimes
             Hidden(myForm, "TimerEventProcessor", Nothing, EventArgs.Empty)
