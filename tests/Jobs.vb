@@ -45,7 +45,7 @@ Public Class Jobs
         Assert.Equal({0.0, 12.5}, {Sounds(myForm).Rows(0)("StartSelection"), Sounds(myForm).Rows(0)("EndSelection")})
         Assert.Equal("Not Playable.", Sounds(myForm).Rows(1).RowError)
         Assert.Equal(Environment.GetCommandLineArgs()(1), GetSetting("SoundTool2", "Startup", "Database"))
-        myStyle = myForm.Controls.OfType(Of DataGrid)().Single().TableStyles("Sound")
+        myStyle = Grid(myForm).TableStyles("Sound")
         Assert.Equal(sSound.Length * 6 + 7, myStyle.GridColumnStyles("Path").Width)
         Assert.Equal("Frequency".Length * 6 + 7, myStyle.GridColumnStyles("Frequency").Width)
 
