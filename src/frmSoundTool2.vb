@@ -158,8 +158,9 @@ Public Class frmSoundTool2
         Dim myRow As dsSound.SoundRow
 
 
-        ' Player 0 serves as a probe to read each file's length.
-        For i = 0 To gdsSound.Sound.Rows.Count - 1
+        ' Player 0 serves as a probe to read each file's length. The rows are checked from the
+        ' last, so removing one leaves the rows still to check where they were.
+        For i = gdsSound.Sound.Rows.Count - 1 To 0 Step -1
             myRow = gdsSound.Sound(i)
             Try
                 ' Any exception while probing removes the row.
@@ -229,6 +230,8 @@ Public Class frmSoundTool2
 
                 SaveSetting("SoundTool2", "Startup", "Database", gCurrentFile)
             Catch myException As Exception
+                ' The list no longer holds the old file's rows, so the next Save asks for a name.
+                gCurrentFile = ""
                 MsgBox(myException.ToString)
             End Try
         End If
@@ -436,8 +439,8 @@ Public Class frmSoundTool2
             datafiles = e.Data.GetData(DataFormats.FileDrop)
             i = 0
             lastFile = False
-            ' The loop runs until indexing past the dropped files throws. That first exception is
-            ' what ends it.
+            ' The loop runs until indexing past the dropped files throws. An error on a file before
+            ' that is shown, and the next file is tried.
             Do Until lastFile
                 Try 'this trys will be false if nothing more to copy
                     Me.myMMC(0).mmc.FileName = datafiles(i)
@@ -449,7 +452,8 @@ Public Class frmSoundTool2
                         Me.gdsSound.Sound.AddSoundRow("", 0, Me.myMMC(0).mmc.SelectionEnd, 0, 1, datafiles(i))
                     End If
                 Catch myException As Exception
-                    lastFile = True
+                    lastFile = i >= datafiles.Length
+                    If Not lastFile Then MsgBox(myException.ToString)
                 End Try
                 i += 1
             Loop
@@ -579,7 +583,7 @@ Public Class frmSoundTool2
         ' Columns are read by position: 1 is start, 2 is end, 3 is volume and 5 is path.
         If IsDBNull(dgSounds.Item(iCurrentRow, 5)) Then Exit Sub 'No sound present
         Dim myRow As DataRow
-        If Me.gdsSound.Sound(iCurrentRow).RowError <> "" Then
+        If Me.gdsSound.Sound.DefaultView(iCurrentRow).Row.RowError <> "" Then
             Exit Sub
         End If
 
@@ -626,10 +630,10 @@ Public Class frmSoundTool2
 
         maximumReach = Screen.GetBounds(myForm)
         With myForm
-            ' The form is moved to the edge if its corner is off screen or within 50 px of the far
-            ' edge. Example: on a 1920-wide screen, Left = 1900 is past 1870, so it becomes 0.
-            If .Top < 0 Or .Top > maximumReach.Height - 50 Then .Top = 0
-            If .Left < 0 Or .Left > maximumReach.Width - 50 Then .Left = 0
+            ' The form is moved to 0 if its corner is off its screen or within 50 px of that screen's
+            ' far edge. Example: on a 1920-wide screen, Left = 1900 is past 1870, so it becomes 0.
+            If .Top < maximumReach.Top Or .Top > maximumReach.Bottom - 50 Then .Top = 0
+            If .Left < maximumReach.Left Or .Left > maximumReach.Right - 50 Then .Left = 0
         End With
     End Sub
 

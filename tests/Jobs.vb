@@ -40,7 +40,9 @@ Public Class Jobs
         Dim sSound As String = Wav(InFolder("twelve.wav"), 12.5)
         Dim myStyle As DataGridTableStyle
 
-        myForm = Start({"", -1, 20, 50, 1, sSound}, {"gone", 0, 5, 50, 1, InFolder("gone.wav")})
+        ' A row typed in with no path is dropped; the rows after it are still checked.
+        myForm = Start({"typed", 0, 1, 50, 1, DBNull.Value}, {"", -1, 20, 50, 1, sSound}, {"gone", 0, 5, 50, 1, InFolder("gone.wav")})
+        Assert.Empty(Messages)
         Assert.Equal(2, Sounds(myForm).Rows.Count)
         Assert.Equal({0.0, 12.5}, {Sounds(myForm).Rows(0)("StartSelection"), Sounds(myForm).Rows(0)("EndSelection")})
         Assert.Equal("Not Playable.", Sounds(myForm).Rows(1).RowError)
@@ -94,6 +96,13 @@ Public Class Jobs
         Answering(Sub() Choose(myForm, "File", "Open"), sFile:=InFolder("saved.st2"))
         Assert.Equal({"a", 0.0, 1.0, 50, 2, sSound}, Sounds(myForm).Rows(0).ItemArray)
         Assert.Equal(InFolder("saved.st2"), GetSetting("SoundTool2", "Startup", "Database"))
+
+        ' A file that fails to open leaves the saved list alone: the next Save asks for a name.
+        File.WriteAllText(InFolder("bad.st2"), "not a list")
+        Answering(Sub() Choose(myForm, "File", "Open"), sFile:=InFolder("bad.st2"))
+        Answering(Sub() Choose(myForm, "File", "Save"), sFile:=InFolder("other.st2"))
+        Assert.True(File.Exists(InFolder("other.st2")))
+        Assert.Contains(sSound, File.ReadAllText(InFolder("saved.st2")))
     End Sub
 
     <Fact>
