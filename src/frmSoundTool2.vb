@@ -85,7 +85,6 @@ Public Class frmSoundTool2
 
     Private Sub Initilize()
         'read settings
-        Dim i As Integer
 
         'check version against poll on web
         Me.VersionCheck()
@@ -376,7 +375,6 @@ Public Class frmSoundTool2
     Private Sub ResizeColOnGrid(ByVal datagrid1 As System.Windows.Forms.DataGrid)
 
         Dim longest As Object
-        Dim column As Integer
         Dim row As Integer
         Dim rows As Integer
         Dim strvalue As String
@@ -471,8 +469,6 @@ Public Class frmSoundTool2
     End Sub
 
     Private Sub mnuClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuClear.Click
-        Dim returnFailure As Boolean
-
         If Me.gdsSound.Sound.Count > 0 Then
             Me.gdsSound.Sound.Clear()
         End If
@@ -562,8 +558,6 @@ Public Class frmSoundTool2
     End Sub
 
     Private Sub mnuStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuStart.Click
-        Dim myPlayer As MediaPlayer.MediaPlayer
-
         Call Me.CyclePlaying(CycleEvent.cycle)
 
     End Sub
@@ -575,14 +569,12 @@ Public Class frmSoundTool2
     Private Sub InteractivePlay()
         Dim i As Integer
         Dim iCurrentRow As Integer
-        Dim bCertainMessage As Boolean
 
         ' Each preview counts as 100 ticks toward the registration message.
         CheckRegistration(100)
         iCurrentRow = dgSounds.CurrentRowIndex
         ' Columns are read by position: 1 is start, 2 is end, 3 is volume and 5 is path.
         If IsDBNull(dgSounds.Item(iCurrentRow, 5)) Then Exit Sub 'No sound present
-        Dim myRow As DataRow
         If Me.gdsSound.Sound.DefaultView(iCurrentRow).Row.RowError <> "" Then
             Exit Sub
         End If
@@ -638,8 +630,6 @@ Public Class frmSoundTool2
     End Sub
 
     Private Sub mnuNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuNew.Click
-
-        Dim returnFailure As Boolean
 
         ' Clearing the path makes the next Save ask for a file name.
         gCurrentFile = ""

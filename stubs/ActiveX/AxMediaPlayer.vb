@@ -9,9 +9,6 @@ Namespace MediaPlayer
         mpClosed
     End Enum
 
-    Public Class MediaPlayer
-    End Class
-
 End Namespace
 
 Namespace AxMediaPlayer
