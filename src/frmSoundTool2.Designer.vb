@@ -24,7 +24,7 @@ Partial Class frmSoundTool2
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents mnuSaveAs As System.Windows.Forms.MenuItem
-    Friend WithEvents msuSave As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSave As System.Windows.Forms.MenuItem
     Friend WithEvents mnuSelected As System.Windows.Forms.MenuItem
     Friend WithEvents mnuClear As System.Windows.Forms.MenuItem
     Friend WithEvents tmrMain As System.Windows.Forms.Timer
@@ -48,7 +48,7 @@ Partial Class frmSoundTool2
         Me.mnuNew = New System.Windows.Forms.MenuItem()
         Me.mnuOpen = New System.Windows.Forms.MenuItem()
         Me.mnuSaveAs = New System.Windows.Forms.MenuItem()
-        Me.msuSave = New System.Windows.Forms.MenuItem()
+        Me.mnuSave = New System.Windows.Forms.MenuItem()
         Me.mnuClear = New System.Windows.Forms.MenuItem()
         Me.MenuItem1 = New System.Windows.Forms.MenuItem()
         Me.mnuAddSound = New System.Windows.Forms.MenuItem()
@@ -84,7 +84,7 @@ Partial Class frmSoundTool2
         'mnuFile
         '
         Me.mnuFile.Index = 0
-        Me.mnuFile.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuNew, Me.mnuOpen, Me.mnuSaveAs, Me.msuSave, Me.mnuClear, Me.MenuItem1, Me.mnuAddSound, Me.mnuOptions})
+        Me.mnuFile.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuNew, Me.mnuOpen, Me.mnuSaveAs, Me.mnuSave, Me.mnuClear, Me.MenuItem1, Me.mnuAddSound, Me.mnuOptions})
         Me.mnuFile.Text = "File"
         '
         'mnuNew
@@ -102,10 +102,10 @@ Partial Class frmSoundTool2
         Me.mnuSaveAs.Index = 2
         Me.mnuSaveAs.Text = "Save As ..."
         '
-        'msuSave
+        'mnuSave
         '
-        Me.msuSave.Index = 3
-        Me.msuSave.Text = "Save"
+        Me.mnuSave.Index = 3
+        Me.mnuSave.Text = "Save"
         '
         'mnuClear
         '

@@ -242,7 +242,7 @@ Public Class frmSoundTool2
 
     End Sub
 
-    Private Sub msuSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles msuSave.Click
+    Private Sub mnuSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSave.Click
         Dim myResult As DialogResult
 
         ' An empty path means the list came from New, so Save behaves like Save As.
