@@ -703,7 +703,7 @@ Public Class frmSoundTool2
             Exit Sub
         End If
 
-        newversion = CStr(e.text)
+        newversion = e.text
         If newversion.Length < 16 OrElse newversion.Substring(0, 15) <> "Soundtool2 VER:" Then
             Me.AxBrowserVersion.Quit()
             Exit Sub
