@@ -144,8 +144,8 @@ Friend Module Person
 
 End Module
 
-' Started with no argument, as a person starts SoundTool2, for the test of job 2: prints the paths
-' of the rows it loaded.
+' Started with no argument, as a person starts SoundTool2, for the test of the remembered list:
+' prints the paths of the rows it loaded.
 Friend Module Program
 
     Friend Sub Main()

@@ -1,6 +1,6 @@
-' One test a job of ../shared/JOBS.md, through the real frmSoundTool2 and the stand-ins, then the
-' rules the jobs rest on. Every setting a test writes is put back.
-Public Class Jobs
+' What a person does with SoundTool2, through the real frmSoundTool2 and the stand-ins, then the
+' rules it rests on. Every setting a test writes is put back.
+Public Class SoundTool2Tests
     Implements IDisposable
 
     Private ReadOnly sKeys() As String = {"Configure\TimerSeconds", "Configure\NumberOfPlayers", "Configure\NumberOfBackgrounds", "Startup\Database", "Tips\GridDrop"}
@@ -36,7 +36,7 @@ Public Class Jobs
     End Function
 
     <Fact>
-    Public Sub Job01_OpenAListAtStart()
+    Public Sub OpenAListAtStart()
         Dim sSound As String = Wav(InFolder("twelve.wav"), 12.5)
         Dim myStyle As DataGridTableStyle
 
@@ -61,9 +61,9 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job02_StartWithoutArgumentReopensTheRememberedList()
+    Public Sub StartWithoutArgumentReopensTheRememberedList()
         Dim myList As New dsSound
-        Dim myStart As New ProcessStartInfo("mono", """" & New Uri(GetType(Jobs).Assembly.CodeBase).LocalPath & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = sFolder}
+        Dim myStart As New ProcessStartInfo("mono", """" & New Uri(GetType(SoundTool2Tests).Assembly.CodeBase).LocalPath & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = sFolder}
 
         myList.Sound.AddSoundRow("", 0, 1, 50, 1, Wav(InFolder("remembered.wav"), 1))
         myList.WriteXml(InFolder("remembered.st2"))
@@ -75,7 +75,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job03_NewThenSaveAsksForAName()
+    Public Sub NewThenSaveAsksForAName()
         myForm = Start({"a", 0, 1, 50, 2, Wav(InFolder("one.wav"), 1)})
         Choose(myForm, "File", "New")
         Assert.Equal(0, Sounds(myForm).Rows.Count)
@@ -85,7 +85,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job04_05_SaveAsThenOpenGivesTheSameRows()
+    Public Sub SaveAsThenOpenGivesTheSameRows()
         Dim sSound As String = Wav(InFolder("one.wav"), 1)
 
         myForm = Start({"a", 0, 1, 50, 2, sSound})
@@ -106,7 +106,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job06_07_SaveWritesTheCurrentFileAndClearEmpties()
+    Public Sub SaveWritesTheCurrentFileAndClearEmpties()
         Dim myList As New dsSound
 
         myForm = Start({"a", 0, 1, 50, 2, Wav(InFolder("one.wav"), 1)})
@@ -119,7 +119,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job08_AddSound()
+    Public Sub AddSound()
         Dim sSound As String = Wav(InFolder("two.wav"), 2)
 
         SaveSetting("SoundTool2", "Tips", "GridDrop", "False")
@@ -137,7 +137,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job09_DropSounds()
+    Public Sub DropSounds()
         Dim sFiles() As String = {Wav(InFolder("a.wav"), 0.5), Au(InFolder("b.au"), 1.5), Midi(InFolder("c.mid")), InFolder("d.txt")}
 
         File.WriteAllText(sFiles(3), "no sound")
@@ -149,7 +149,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job10_Options()
+    Public Sub Options()
         Dim sNames() As String = {"nudTimerSeconds", "nudNumberOfPlayers", "nudNumberOfBackgrounds"}
         Dim sShown As String = ""
 
@@ -180,7 +180,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job11_Preview()
+    Public Sub Preview()
         Dim sSound As String = Wav(InFolder("long.wav"), 30)
         Dim myPlayer As AxMediaPlayer.AxMediaPlayer
 
@@ -200,7 +200,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job12_PlayTheSoundscapeWithFewPlayers()
+    Public Sub PlayTheSoundscapeWithFewPlayers()
         Dim sSound As String = Wav(InFolder("long.wav"), 30)
         Dim myPlayers As List(Of AxMediaPlayer.AxMediaPlayer)
 
@@ -241,7 +241,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job13_RegistrationReminder()
+    Public Sub RegistrationReminder()
         Dim sSound As String = Wav(InFolder("long.wav"), 30)
 
         myForm = Start({"", 0, 30, 50, 0, sSound}, {"", 0, 30, 50, 1, sSound})
@@ -264,7 +264,7 @@ Public Class Jobs
     End Sub
 
     <Fact>
-    Public Sub Job14_VersionCheck()
+    Public Sub VersionCheck()
         Dim myProxy As Net.IWebProxy = Net.WebRequest.DefaultWebProxy
 
         Try
@@ -298,7 +298,7 @@ Public Class Jobs
     End Function
 
     <Fact>
-    Public Sub Job15_Window()
+    Public Sub Window()
         ' A corner off screen, or within 50 pixels of its far edge, is moved back to 0.
         For Each myCorner As Drawing.Point() In {({New Drawing.Point(Screen.PrimaryScreen.Bounds.Width - 40, 100), New Drawing.Point(0, 100)}), ({New Drawing.Point(100, -20), New Drawing.Point(100, 0)})}
             myForm = New frmSoundTool2 With {.StartPosition = FormStartPosition.Manual, .Location = myCorner(0)}
